@@ -50,10 +50,13 @@ Public Class Form1
             Case 2
                 DelayTime = 3
             Case 3
+                DelayTime = 1
             Case 4
                 DelayTime = 1
             Case 5
+                DelayTime = 0
             Case 6
+                DelayTime = 0
             Case 7
                 DelayTime = 0
         End Select

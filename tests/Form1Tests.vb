@@ -93,6 +93,19 @@ Public Class Form1Tests
         Assert.Equal({"Node 005 under controll", "Node 042 under controll"}, Items("List_NodeList"))
     End Sub
 
+    ' The delay passed to CPM_AddNode follows the chosen baud; each rate is chosen after 10 kbps,
+    ' so a rate that leaves the delay unset keeps 15.
+    <Fact>
+    Public Sub EachBaudRateSetsTheDelayThatAddNodePasses()
+        Dim delay = GetType(Form1).GetField("DelayTime", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim expected As UInt16() = {15, 7, 3, 1, 1, 0, 0, 0}
+        For baud = 0 To 7
+            Find(Of ComboBox)("Combo_Baud").SelectedIndex = 0
+            Find(Of ComboBox)("Combo_Baud").SelectedIndex = baud
+            Assert.Equal(expected(baud), CType(delay.GetValue(Form), UInt16))
+        Next
+    End Sub
+
     <Fact>
     Public Sub RemoveNodeLeavesTheOtherNode()
         AddBothNodes()
