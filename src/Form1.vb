@@ -34,7 +34,7 @@ Public Class Form1
         CPM_ShutdownMaster(BOARD, PORT)
     End Sub
 
-    Private Sub Combo_Com_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_Board.SelectedIndexChanged
+    Private Sub Combo_Board_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Combo_Board.SelectedIndexChanged
         BOARD = Combo_Board.SelectedIndex
     End Sub
 
