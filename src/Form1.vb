@@ -112,7 +112,6 @@ Public Class Form1
         ' An upper bound of 16 gives 17 bytes, but only bytes 0 to 15 are decoded, 8 bits each,
         ' for node IDs 0 to 127.
         Dim NodeList(16) As Byte
-        Dim tempStr As String
         Dim cnt As Byte
 
         cnt = 0
@@ -142,8 +141,7 @@ Public Class Form1
             For i = 0 To 7
                 ' Bit i of byte temp stands for node temp*8+i, so byte 5 with mask 4 is node 42.
                 If ((NodeList(temp) And NODE_NO) <> 0) Then
-                    tempStr = "Node " + cnt.ToString("D3") + " under controll"
-                    List_NodeList.Items.Add(tempStr)
+                    List_NodeList.Items.Add("Node " + cnt.ToString("D3") + " under controll")
                 End If
                 cnt += 1
                 ' NODE_NO runs 1 to 128 and reaches 256 after the last bit, which UInt16 holds,
@@ -159,7 +157,6 @@ Public Class Form1
         Dim temp As UInt16
         Dim i As UInt16
         Dim NodeList(16) As Byte
-        Dim tempStr As String
         Dim cnt As Byte
 
         cnt = 0
@@ -186,8 +183,7 @@ Public Class Form1
             NODE_NO = 1
             For i = 0 To 7
                 If ((NodeList(temp) And NODE_NO) <> 0) Then
-                    tempStr = "Node " + cnt.ToString("D3") + " under controll"
-                    List_NodeList.Items.Add(tempStr)
+                    List_NodeList.Items.Add("Node " + cnt.ToString("D3") + " under controll")
                 End If
                 cnt += 1
                 NODE_NO = NODE_NO * 2
@@ -200,7 +196,6 @@ Public Class Form1
         Dim temp As UInt16
         Dim i As UInt16
         Dim NodeList(16) As Byte
-        Dim tempStr As String
         Dim cnt As Byte
 
         cnt = 0
@@ -230,8 +225,7 @@ Public Class Form1
             NODE_NO = 1
             For i = 0 To 7
                 If ((NodeList(temp) And NODE_NO) <> 0) Then
-                    tempStr = cnt.ToString("D3")
-                    Combo_Node.Items.Add(tempStr)
+                    Combo_Node.Items.Add(cnt.ToString("D3"))
                     NODE_CNT += 1
                 End If
                 cnt += 1
