@@ -106,8 +106,8 @@ Public Class Form1
 
 
     Private Sub Btn_AddNode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_AddNode.Click
-        Dim NODE_NO As UInt16
-        Dim temp As UInt16
+        Dim BitMask As UInt16
+        Dim ByteNo As UInt16
         Dim i As UInt16
         ' An upper bound of 16 gives 17 bytes, but only bytes 0 to 15 are decoded, 8 bits each,
         ' for node IDs 0 to 127.
@@ -115,7 +115,7 @@ Public Class Form1
         Dim cnt As Byte
 
         cnt = 0
-        NODE_NO = 0
+        BitMask = 0
         ' NODE is the node combo choice, or 1 from Form1_Load before any scan.
         ret = CPM_AddNode(BOARD, PORT, NODE, 1, DelayTime, 200, BlockMode)
         If (ret <> 0) Then
@@ -136,31 +136,31 @@ Public Class Form1
         List_NodeList.Items.Clear()
 
         'get node info. from NodeList
-        For temp = 0 To 15
-            NODE_NO = 1
+        For ByteNo = 0 To 15
+            BitMask = 1
             For i = 0 To 7
-                ' Bit i of byte temp stands for node temp*8+i, so byte 5 with mask 4 is node 42.
-                If ((NodeList(temp) And NODE_NO) <> 0) Then
+                ' Bit i of byte ByteNo stands for node ByteNo*8+i, so byte 5 with mask 4 is node 42.
+                If ((NodeList(ByteNo) And BitMask) <> 0) Then
                     List_NodeList.Items.Add("Node " + cnt.ToString("D3") + " under controll")
                 End If
                 cnt += 1
-                ' NODE_NO runs 1 to 128 and reaches 256 after the last bit, which UInt16 holds,
+                ' BitMask runs 1 to 128 and reaches 256 after the last bit, which UInt16 holds,
                 ' and cnt ends at 128, within Byte.
-                NODE_NO = NODE_NO * 2
+                BitMask = BitMask * 2
             Next i
-        Next temp
+        Next ByteNo
 
     End Sub
 
     Private Sub Btn_Remove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Remove.Click
-        Dim NODE_NO As UInt16
-        Dim temp As UInt16
+        Dim BitMask As UInt16
+        Dim ByteNo As UInt16
         Dim i As UInt16
         Dim NodeList(16) As Byte
         Dim cnt As Byte
 
         cnt = 0
-        NODE_NO = 0
+        BitMask = 0
 
         ret = CPM_RemoveNode(BOARD, PORT, NODE, BlockMode)
         If (ret <> 0) Then
@@ -179,27 +179,27 @@ Public Class Form1
         List_NodeList.Items.Clear()
 
         'get node info. from NodeList
-        For temp = 0 To 15
-            NODE_NO = 1
+        For ByteNo = 0 To 15
+            BitMask = 1
             For i = 0 To 7
-                If ((NodeList(temp) And NODE_NO) <> 0) Then
+                If ((NodeList(ByteNo) And BitMask) <> 0) Then
                     List_NodeList.Items.Add("Node " + cnt.ToString("D3") + " under controll")
                 End If
                 cnt += 1
-                NODE_NO = NODE_NO * 2
+                BitMask = BitMask * 2
             Next i
-        Next temp
+        Next ByteNo
     End Sub
 
     Private Sub Btn_ScanNode_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_ScanNode.Click
-        Dim NODE_NO As UInt16
-        Dim temp As UInt16
+        Dim BitMask As UInt16
+        Dim ByteNo As UInt16
         Dim i As UInt16
         Dim NodeList(16) As Byte
         Dim cnt As Byte
 
         cnt = 0
-        NODE_NO = 0
+        BitMask = 0
 
         'scan node mode
 
@@ -221,17 +221,17 @@ Public Class Form1
         ' scan only.
         NODE_CNT = 0
         'get node info. from NodeList
-        For temp = 0 To 15
-            NODE_NO = 1
+        For ByteNo = 0 To 15
+            BitMask = 1
             For i = 0 To 7
-                If ((NodeList(temp) And NODE_NO) <> 0) Then
+                If ((NodeList(ByteNo) And BitMask) <> 0) Then
                     Combo_Node.Items.Add(cnt.ToString("D3"))
                     NODE_CNT += 1
                 End If
                 cnt += 1
-                NODE_NO = NODE_NO * 2
+                BitMask = BitMask * 2
             Next i
-        Next temp
+        Next ByteNo
 
         If (Combo_Node.Items.Count <> 0) Then
             Combo_Node.Enabled = True
